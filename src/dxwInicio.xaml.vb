@@ -134,6 +134,7 @@ G10:
                     dsc.idGrupoMenu = u1.gruposusuarios.idGrupoMenu
                     dsc.idUsuario = u1.idUsuario
                     dsc.IdSesion = 0
+                    Comun.dsc = dsc
                     If u1.idTema.HasValue Then
                         DevExpress.Xpf.Core.ThemeManager.ApplicationThemeName = u1.enumeraciones.ValorAlfabetico1
                     End If

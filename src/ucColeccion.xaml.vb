@@ -28,6 +28,47 @@ Partial Class ucColeccion
             End If
         End With
     End Sub
+    Private Sub apCL_EjecutarAccion(ByVal sender As Object, ByVal e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByVal idAccion As Integer) Handles apCL.EjecutarAccion
+        ' Each action opens its dialog with the rows already linked selected; on Accept the chosen
+        ' rows not yet linked are added and the unchosen links deleted. The bar's Save stores them.
+        Dim ColeccionO = CType(Me.apCL.DataContext, colecciones)
+        Dim Ventana = System.Windows.Window.GetWindow(Me)
+        Select Case idAccion
+            Case 1
+                Dim dxw As New dxwAnnadirAutor(bd, ColeccionO.autorescolecciones.Select(Function(x) CType(x.idAutor, Integer?)).ToList) With {.Owner = Ventana}
+                If dxw.ShowDialog() Then
+                    For Each ac In ColeccionO.autorescolecciones.Where(Function(x) Not dxw.la.Any(Function(a) a.idAutores = x.idAutor)).ToList
+                        bd.DeleteObject(ac)
+                    Next
+                    For Each a In dxw.la.Where(Function(x) Not ColeccionO.autorescolecciones.Any(Function(ac) ac.idAutor = x.idAutores)).ToList
+                        ColeccionO.autorescolecciones.Add(New autorescolecciones With {.autores = a})
+                    Next
+                End If
+            Case 2
+                Dim dxw As New dxwAnnadirObra(bd, ColeccionO.obrascolecciones.Select(Function(x) CType(x.idObra, Integer?)).ToList) With {.Owner = Ventana}
+                If dxw.ShowDialog() Then
+                    For Each oc In ColeccionO.obrascolecciones.Where(Function(x) Not dxw.lo.Any(Function(o) o.idObras = x.idObra)).ToList
+                        bd.DeleteObject(oc)
+                    Next
+                    ' New works go last, after the highest Orden already linked.
+                    Dim Orden = ColeccionO.obrascolecciones.Select(Function(x) CInt(x.Orden)).DefaultIfEmpty().Max
+                    For Each o In dxw.lo.Where(Function(x) Not ColeccionO.obrascolecciones.Any(Function(oc) oc.idObra = x.idObras)).ToList
+                        Orden += 1
+                        ColeccionO.obrascolecciones.Add(New obrascolecciones With {.obras = o, .Orden = Orden})
+                    Next
+                End If
+            Case 3
+                Dim dxw As New dxwAnnadirColeccion(bd, ColeccionO.coleccionescolecciones1.Select(Function(x) CType(x.idColeccionHijo, Integer?)).ToList, ColeccionO.Codigo) With {.Owner = Ventana}
+                If dxw.ShowDialog() Then
+                    For Each cc In ColeccionO.coleccionescolecciones1.Where(Function(x) Not dxw.lc.Any(Function(c) c.idColeccion = x.idColeccionHijo)).ToList
+                        bd.DeleteObject(cc)
+                    Next
+                    For Each c In dxw.lc.Where(Function(x) Not ColeccionO.coleccionescolecciones1.Any(Function(cc) cc.idColeccionHijo = x.idColeccion)).ToList
+                        ColeccionO.coleccionescolecciones1.Add(New coleccionescolecciones With {.colecciones = c})
+                    Next
+                End If
+        End Select
+    End Sub
     Private Sub apCL_Enlazar(ByVal Celda As EditGridCellData, ByVal Defecto As Boolean) Handles apCL.Enlazar
         Try
             ' FieldName is lowercased so the cases match however the column names are cased.

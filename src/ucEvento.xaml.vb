@@ -69,7 +69,7 @@ Public Class ucEvento
                 Order By o.autores.OrdenListado, o.TituloOriginal
                 Select o, Descripcion = o.TituloOriginal & " - " & o.autores.OrdenListado
 
-        ' Rows are anonymous objects wrapping the entity in o, hence ValueMember "o.idObra" in the
+        ' Rows are anonymous objects wrapping the entity in o, hence ValueMember "o.idObras" in the
         ' XAML.
         leObra.ItemsSource = l.ToList()
 

@@ -53,6 +53,16 @@ Partial Public Class ucObraVersion
     Private Sub apCL_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles apCL.Enlazar
     End Sub
 
+    Private Sub apCL_AntesGuardar(sender As Object, e As DevExpress.Xpf.Bars.ItemClickEventArgs, ByRef Cancelar As Boolean, ByRef MensajesError As System.Collections.Hashtable) Handles apCL.AntesGuardar
+        Dim vers As obrasversion = DirectCast(apCL.DataContext, obrasversion)
+        ' A new version is coded after its work and its number among the work's saved versions
+        ' plus one: the second version of OB5 is OB5.2.
+        If vers.EntityState = Data.EntityState.Added Then
+            Dim idObraV As Integer = vers.idObra
+            vers.CodigoNuevo = bd.obras.First(Function(x) x.idObras = idObraV).Codigo & "." & (bd.obrasversion.Count(Function(x) x.idObra = idObraV) + 1)
+        End If
+    End Sub
+
     Private Sub apCL_EstadoCambiado(EstadoAnterior As EstadosCablin, EstadoNuevo As EstadosCablin) Handles apCL.EstadoCambiado
     End Sub
 
