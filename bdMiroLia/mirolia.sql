@@ -111,7 +111,7 @@ CREATE TABLE eventos (
 CREATE TABLE menus (
   idMenus int NOT NULL AUTO_INCREMENT,
   idMenuPadre int,
-  idGrupoMenu int NOT NULL,
+  idGrupoMenu int,
   Texto varchar(100) NOT NULL,
   Accion varchar(255) NOT NULL,
   MostrarEnPanel tinyint(1) NOT NULL DEFAULT 0,
@@ -215,17 +215,17 @@ SELECT idPermiso, 1, 1, 1, 1, 1, 1, 1 FROM permisos;
 INSERT INTO menus (idMenus, idMenuPadre, idGrupoMenu, Texto, Accion, MostrarEnPanel, Orden, idPermiso) VALUES
 (1, NULL, 1, 'Catálogo', '', 1, 1, NULL),
 (2, NULL, 1, 'Administración', '', 1, 2, NULL),
-(3, 1, 1, 'Autores', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucAutores', 1, 1, 1),
-(4, 1, 1, 'Obras', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucObras', 1, 2, 2),
-(5, 1, 1, 'Versiones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucObraVersiones', 1, 3, 3),
-(6, 1, 1, 'Capítulos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucCapitulos', 1, 4, 4),
-(7, 1, 1, 'Colecciones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucColecciones', 1, 5, 5),
-(8, 1, 1, 'Eventos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucEventos', 1, 6, 6),
-(9, 2, 1, 'Usuarios', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucUsuarios', 1, 1, 8),
-(10, 2, 1, 'Grupos de usuarios', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucGruposUsuarios', 1, 2, 10),
-(11, 2, 1, 'Permisos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucPermisos', 1, 3, 7),
-(12, 2, 1, 'Enumeraciones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucGruposEnumeraciones', 1, 4, 12),
-(13, 2, 1, 'Cambio de contraseña', 'CLASE=tsWPF.ApCabLin;PAR=ucCambioContrasenna', 1, 5, NULL);
+(3, 1, NULL, 'Autores', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucAutores', 1, 1, 1),
+(4, 1, NULL, 'Obras', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucObras', 1, 2, 2),
+(5, 1, NULL, 'Versiones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucObraVersiones', 1, 3, 3),
+(6, 1, NULL, 'Capítulos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucCapitulos', 1, 4, 4),
+(7, 1, NULL, 'Colecciones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucColecciones', 1, 5, 5),
+(8, 1, NULL, 'Eventos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucEventos', 1, 6, 6),
+(9, 2, NULL, 'Usuarios', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucUsuarios', 1, 1, 8),
+(10, 2, NULL, 'Grupos de usuarios', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucGruposUsuarios', 1, 2, 10),
+(11, 2, NULL, 'Permisos', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucPermisos', 1, 3, 7),
+(12, 2, NULL, 'Enumeraciones', 'CLASE=tsWPF.ApLineas;SUB=AbrirUcL;PAR=GestionMirolia.ucGruposEnumeraciones', 1, 4, 12),
+(13, 2, NULL, 'Cambio de contraseña', 'CLASE=tsWPF.ApCabLin;PAR=ucCambioContrasenna', 1, 5, NULL);
 INSERT INTO gruposenumeraciones (idGrupoEnumeracion, Grupo, Descripcion, Oculto) VALUES
 (1, 'CONF', 'Configuración', 1), (2, 'ACCION', 'Acciones de los eventos', 1), (3, 'SEXO', 'Sexo', 0), (4, 'NACIONALIDAD', 'Nacionalidades', 0),
 (5, 'IDIOMA', 'Idiomas', 0), (6, 'GENEROS', 'Géneros', 0), (7, 'TIPCOL', 'Tipos de colección', 0), (8, 'TEMAS', 'Temas', 0);

@@ -1055,7 +1055,7 @@ End Class
 <EdmEntityType(NamespaceName:=Entidad.NS, Name:="menus")>
 Public Class menus
     Inherits Entidad
-    Private _idMenus As Integer, _idMenuPadre As Integer?, _idGrupoMenu As Integer, _Texto As String, _Accion As String, _MostrarEnPanel As Boolean, _Orden As Integer, _idPermiso As Integer?
+    Private _idMenus As Integer, _idMenuPadre As Integer?, _idGrupoMenu As Integer?, _Texto As String, _Accion As String, _MostrarEnPanel As Boolean, _Orden As Integer, _idPermiso As Integer?
 
     <EdmScalarProperty(EntityKeyProperty:=True, IsNullable:=False)> Public Property idMenus As Integer
         Get
@@ -1075,11 +1075,11 @@ Public Class menus
         End Set
     End Property
 
-    <EdmScalarProperty(IsNullable:=False)> Public Property idGrupoMenu As Integer
+    <EdmScalarProperty> Public Property idGrupoMenu As Integer?
         Get
             Return _idGrupoMenu
         End Get
-        Set(v As Integer)
+        Set(v As Integer?)
             Asigna(_idGrupoMenu, v)
         End Set
     End Property
