@@ -11,8 +11,8 @@ Public Class Comun
     ''' Resolves the six flags for one permission: user 1 gets all, then the user's own grant, then
     ''' the user's group grant, else none.
     ''' </summary>
-    Public Shared Function ObtienePermisos(ByVal bd As miroliaEntities, ByVal idPermiso As Integer?, ByVal idUsuario As Integer) As Permisos
-        Dim RdoPermisos As Permisos = New Permisos()
+    Public Shared Function ObtienePermisos(ByVal bd As miroliaEntities, ByVal idPermiso As Integer?, ByVal idUsuario As Integer) As tsWPF.Permisos
+        Dim RdoPermisos As tsWPF.Permisos = New tsWPF.Permisos()
 
         'Los Permisos se han estructurado en grupos de acceso
         'consultar,modificar y otros
@@ -93,8 +93,8 @@ Public Class Comun
     ''' Same lookup keyed by CodigoPermiso, with no shortcut for a missing code: an unmatched code
     ''' ends with every flag False.
     ''' </summary>
-    Public Shared Function ObtienePermisos(ByVal bd As miroliaEntities, ByVal Codigo As String, ByVal idUsuario As Integer) As Permisos
-        Dim RdoPermisos As Permisos = New Permisos()
+    Public Shared Function ObtienePermisos(ByVal bd As miroliaEntities, ByVal Codigo As String, ByVal idUsuario As Integer) As tsWPF.Permisos
+        Dim RdoPermisos As tsWPF.Permisos = New tsWPF.Permisos()
 
         'Los Permisos se han estructurado en grupos de acceso
         'consultar,modificar y otros

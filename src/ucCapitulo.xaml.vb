@@ -75,8 +75,8 @@ Partial Public Class ucCapitulo
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As Permisos Implements IApCabLin.ObtienePermisos
-        Dim p As Permisos = Comun.ObtienePermisos(bd, "AP.CAPITULOS", apCL.dsc.idUsuario)
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements IApCabLin.ObtienePermisos
+        Dim p As tsWPF.Permisos = Comun.ObtienePermisos(bd, "AP.CAPITULOS", apCL.dsc.idUsuario)
         ' New chapters can never be created from this screen, whatever the stored permissions
         ' allow.
         p.Nuevos = False

@@ -131,7 +131,7 @@ Partial Class ucColeccion
 
     Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles tvObras.CellValueChanged
     End Sub
-    Public Function ObtienePermisos() As Permisos Implements tsWPF.IApCabLin.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApCabLin.ObtienePermisos
         Return Comun.ObtienePermisos(Me.bd, "AP.COLECCIONES", Me.apCL.dsc.idUsuario)
     End Function
 

@@ -53,7 +53,7 @@ Public Class ucEvento
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As Permisos Implements IApCabLin.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements IApCabLin.ObtienePermisos
         Return Comun.ObtienePermisos(bd, "AP.EVENTOS", apCL.dsc.idUsuario)
     End Function
 

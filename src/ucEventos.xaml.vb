@@ -58,7 +58,7 @@ Partial Public Class ucEventos
         ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
 
         ' Only the first configured database is used.
         bd = bdMiroLia.Utilidades.NuevaConexion(dcn.BasesDatos(0))

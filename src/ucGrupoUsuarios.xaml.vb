@@ -62,7 +62,7 @@ Public Class ucGrupoUsuarios
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As Permisos Implements tsWPF.IApCabLin.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApCabLin.ObtienePermisos
         ' Depends on bd from ObtieneContexto and on apCL from EstableceApCabLin, so both must be
         ' set before permissions are asked for.
         Return Comun.ObtienePermisos(bd, "AP.GRUPOUSUARIOS", apCL.dsc.idUsuario)

@@ -93,7 +93,7 @@ Public Class ucGruposEnumeraciones
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As Permisos Implements IApLineas.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements IApLineas.ObtienePermisos
         Return Comun.ObtienePermisos(bd, "AP.GRUPOSENUMERACIONES", ApLineas.dsc.idUsuario)
     End Function
 

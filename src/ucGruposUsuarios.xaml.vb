@@ -62,7 +62,7 @@ Public Class ucGruposUsuarios
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As Permisos Implements IApLineas.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements IApLineas.ObtienePermisos
         Return Comun.ObtienePermisos(bd, "AP.GRUPOSUSUARIOS", ApLineas.dsc.idUsuario)
     End Function
 

@@ -29,7 +29,7 @@ Public Class ucObra
         Dim servicio, servicioNuevo As servicioMirolia.ServiciosMiroLiaClient
 
         Select Case obra.EntityState
-            Case Data.EntityState.Modified
+            Case System.Data.EntityState.Modified
                 ' Si ha cambiado el código de la obra hay que cambiar el directorio de la obra
                 valoresOriginales = bd.ObjectStateManager.GetObjectStateEntry(obra).OriginalValues
                 ' Original values can be read only while the entry is still Modified, so the old
@@ -41,12 +41,12 @@ Public Class ucObra
                     ' becomes "A01\OB7" when the code changes from OB5 to OB7.
                     servicio.ActualizaDirectorio(obra.autores.Codigo & "\" & codigoAnterior, obra.autores.Codigo & "\" & obra.Codigo)
                 End If
-            Case Data.EntityState.Added
+            Case System.Data.EntityState.Added
                 servicioNuevo = Comun.ObtieneWCFServicioMirolia(bd)
                 ' A new work needs obra.autores to be loaded, since its folder sits under the
                 ' author's code. ObtieneDataContext loads it only when idAutor has a value.
                 servicioNuevo.GeneraDirectorio(obra.autores.Codigo & "\" & obra.Codigo)
-            Case Data.EntityState.Deleted
+            Case System.Data.EntityState.Deleted
 
         End Select
     End Sub
@@ -118,7 +118,7 @@ Public Class ucObra
         Me.apCL = ApCabLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
+    Public Function ObtieneContexto(dcn As tsl5.Datos.DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApCabLin.ObtieneContexto
         ' Every other member reads bd, so this must run before any of them.
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd
@@ -139,10 +139,10 @@ Public Class ucObra
 
     Public Sub EstableceOrigenDatosAuxiliares() Implements tsWPF.IApCabLin.EstableceOrigenDatosAuxiliares
         ' Idiomas
-        Dim idiomas = (From enumeracion As enumeraciones In bd.enumeraciones Where enumeracion.gruposenumeraciones.Grupo = "IDIOMA").ToList
+        Dim idiomas = (From enumeracion As bdMiroLia.enumeraciones In bd.enumeraciones Where enumeracion.gruposenumeraciones.Grupo = "IDIOMA").ToList
         cbIdioma.ItemsSource = idiomas
         ' Generos
-        Dim generos = (From enumeracion As enumeraciones In bd.enumeraciones Where enumeracion.gruposenumeraciones.Grupo = "GENEROS").ToList
+        Dim generos = (From enumeracion As bdMiroLia.enumeraciones In bd.enumeraciones Where enumeracion.gruposenumeraciones.Grupo = "GENEROS").ToList
         cbGenero.ItemsSource = generos
         ' Coleccion
         cbColeccion.ItemsSource = (From X As colecciones In bd.colecciones Order By X.Descripcion).ToList()

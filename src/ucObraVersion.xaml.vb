@@ -57,7 +57,7 @@ Partial Public Class ucObraVersion
         Dim vers As obrasversion = DirectCast(apCL.DataContext, obrasversion)
         ' A new version is coded after its work and its number among the work's saved versions
         ' plus one: the second version of OB5 is OB5.2.
-        If vers.EntityState = Data.EntityState.Added Then
+        If vers.EntityState = System.Data.EntityState.Added Then
             Dim idObraV As Integer = vers.idObra
             vers.CodigoNuevo = bd.obras.First(Function(x) x.idObras = idObraV).Codigo & "." & (bd.obrasversion.Count(Function(x) x.idObra = idObraV) + 1)
         End If

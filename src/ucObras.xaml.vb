@@ -68,7 +68,7 @@ Partial Public Class ucObras
 		Return bd
 	End Function
 
-	Function ObtienePermisos() As Permisos Implements tsWPF.IApLineas.ObtienePermisos
+	Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApLineas.ObtienePermisos
 		' Needs ApLineas, so EstableceApLin must have run first.
 		Return Comun.ObtienePermisos(bd, "AP.OBRAS", ApLineas.dsc.idUsuario)
 	End Function

@@ -150,7 +150,7 @@ Class ucCambioContrasenna
 
 
     Public Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApCabLin.ObtienePermisos
-        Dim p As New Permisos
+        Dim p As New tsWPF.Permisos
         p.Consultar = True
         p.Nuevos = False
         p.Eliminar = False
