@@ -56,7 +56,8 @@ Public Class tsLayoutItem
 
     ' Attached values set on editors placed straight in a layout group.
     Public Shared ReadOnly IsEssentialProperty As DependencyProperty = DependencyProperty.RegisterAttached("IsEssential", GetType(Boolean), GetType(tsLayoutItem))
-    Public Shared ReadOnly LabelAdjuntaProperty As DependencyProperty = DependencyProperty.RegisterAttached("Label", GetType(String), GetType(tsLayoutItem))
+    Public Shared ReadOnly LabelAdjuntaProperty As DependencyProperty = DependencyProperty.RegisterAttached("Label", GetType(String), GetType(tsLayoutItem),
+        New PropertyMetadata(Nothing, Sub(d, e) AddHandler CType(d, FrameworkElement).Loaded, AddressOf ColocaEnItem))
     Public Shared ReadOnly WidthAdjuntaProperty As DependencyProperty = DependencyProperty.RegisterAttached("Width", GetType(String), GetType(tsLayoutItem))
 
     Public Shared Function GetIsEssential(d As DependencyObject) As Boolean
@@ -70,6 +71,16 @@ Public Class tsLayoutItem
     End Function
     Public Shared Sub SetLabel(d As DependencyObject, value As String)
         d.SetValue(LabelAdjuntaProperty, value)
+    End Sub
+    ''' <summary>An editor of a layout group labelled with the attached Label takes its place inside a tsLayoutItem, which draws the label.</summary>
+    Private Shared Sub ColocaEnItem(sender As Object, e As RoutedEventArgs)
+        Dim editor = CType(sender, FrameworkElement)
+        RemoveHandler editor.Loaded, AddressOf ColocaEnItem
+        Dim grupo = ItemsControl.ItemsControlFromItemContainer(editor)
+        If grupo Is Nothing Then Return
+        Dim i = grupo.Items.IndexOf(editor)
+        grupo.Items.RemoveAt(i)
+        grupo.Items.Insert(i, New tsLayoutItem With {.Label = GetLabel(editor), .Content = editor})
     End Sub
     Public Shared Function GetWidth(d As DependencyObject) As String
         Return CStr(d.GetValue(WidthAdjuntaProperty))

@@ -113,12 +113,8 @@ Public Class dxwEditor
         Dim rtf As New MemoryStream
         Dim rango As New TextRange(editor.Document.ContentStart, editor.Document.ContentEnd)
         rango.Save(rtf, DataFormats.Rtf)
-        Dim html As New StringBuilder("<html><head><meta charset=""utf-8""></head><body>")
-        For Each bloque In editor.Document.Blocks
-            Dim texto = New TextRange(bloque.ContentStart, bloque.ContentEnd).Text
-            html.Append("<p>").Append(Net.WebUtility.HtmlEncode(texto).Replace(vbCrLf, "<br/>")).Append("</p>")
-        Next
-        html.Append("</body></html>")
-        guardar(rtf, New MemoryStream(Encoding.UTF8.GetBytes(html.ToString())))
+        ' The HTML is made from the saved RTF, so it keeps its formatting (bold, italics, ...).
+        Dim html = "<html><head><meta charset=""utf-8""></head><body>" & RtfPipe.Rtf.ToHtml(New MemoryStream(rtf.ToArray())) & "</body></html>"
+        guardar(rtf, New MemoryStream(Encoding.UTF8.GetBytes(html)))
     End Sub
 End Class

@@ -45,8 +45,8 @@ Namespace DevExpress.Xpf.Grid
         Bottom
     End Enum
 
-    ''' <summary>Shows ItemsSource in a WPF DataGrid: one DataGrid column per GridColumn, or one per simple-typed
-    ''' property of the rows when no GridColumn is declared. A row handle is the row's index in the grid.</summary>
+    ''' <summary>Shows ItemsSource in a WPF DataGrid: one DataGrid column per GridColumn, and one per simple-typed
+    ''' property of the rows when no GridColumn is declared or, with AddNew, after the declared ones. A row handle is the row's index in the grid.</summary>
     <ContentProperty("Columns")>
     Public Class GridControl
         Inherits Control
@@ -193,8 +193,8 @@ Namespace DevExpress.Xpf.Grid
             rejilla.SelectionMode = If(SelectionMode = MultiSelectMode.None, DataGridSelectionMode.Single, DataGridSelectionMode.Extended)
             Dim tipo = TipoFila()
             Dim declaradas As IEnumerable(Of GridColumn) = Columns
-            If Columns.Count = 0 AndAlso tipo IsNot Nothing Then
-                declaradas = (From p In tipo.GetProperties() Where EsSimple(p) Select New GridColumn With {.FieldName = p.Name}).ToList()
+            If (Columns.Count = 0 OrElse AutoGenerateColumns = AutoGenerateColumnsMode.AddNew) AndAlso tipo IsNot Nothing Then
+                declaradas = Columns.Concat(From p In tipo.GetProperties() Where EsSimple(p) AndAlso Not Columns.Any(Function(c) c.FieldName = p.Name) Select New GridColumn With {.FieldName = p.Name}).ToList()
             End If
             rejilla.Columns.Clear()
             columnasDe.Clear()
