@@ -32,7 +32,7 @@ Class ucAutor
                 ' action does nothing.
                 If apCL.dcfg.FechaHoraActualizacion = CType(DataContext, autores).Fecha Then
                     Dim ucO As ucObra = New ucObra
-                    ucO.idAutor = idautor
+                    ucO.idAutor = CType(DataContext, autores).idAutores
                     Dim dxV = Window.GetWindow(Me)
                     ApCabLin.AbrirUcCL(ucO, CType(dxV, dxwInicio).grupodoc, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, Nothing, True, Nothing)
                     Exit Sub

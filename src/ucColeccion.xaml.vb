@@ -20,8 +20,9 @@ Partial Class ucColeccion
             ' throws if idTipo matches no enumeration.
             If bd.enumeraciones.First(Function(x) x.idEnumeracion = .idTipo).Descripcion = "ORDENADA" Then
                 ' Sorts by the current Orden and renumbers from 1 in that order, so orders 3, 7
-                ' and 10 become 1, 2 and 3. ToList takes the rows linked when saving starts.
-                Dim obras = From x In .obrascolecciones.ToList Order By x.Orden
+                ' and 10 become 1, 2 and 3. ToList takes the rows linked when saving starts; the
+                ' second ToList sorts them once, before any Orden is rewritten.
+                Dim obras = (From x In .obrascolecciones.ToList Order By x.Orden).ToList
                 For i = 1 To obras.Count
                     obras(i - 1).Orden = i
                 Next

@@ -89,8 +89,9 @@ Partial Public Class ucGrupoEnumeraciones
             g = New bdMiroLia.gruposenumeraciones
         Else
             ' First throws if no group has this id.
+            Dim idGrupoEnumeracion As Integer = CInt(ValorCampoIndice)
             g = (From qg In bd.gruposenumeraciones
-                Where qg.idGrupoEnumeracion = CInt(ValorCampoIndice)
+                Where qg.idGrupoEnumeracion = idGrupoEnumeracion
                 Select qg).First
         End If
         ' The grid edits the group's own enumeraciones collection, so the rows are saved with that

@@ -53,12 +53,13 @@ Public Class ucObra
 
 
     Private Sub apCL_EjecutarAccion(sender As Object, e As ItemClickEventArgs, idAccion As Integer) Handles apCL.EjecutarAccion
-        Dim idObra As Integer = DirectCast(Me.DataContext, obras).idObras
         Select Case idAccion
             Case 1 ' Añadir versión. Guarda primero si procede
                 ' The version screen opens only when Guardar returns False.
                 If Not apCL.Guardar(Nothing, Nothing, False, False) Then
                     Dim ucObraVersion As New ucObraVersion
+                    ' The id is read after the save, so a new work passes the id it has just been given.
+                    Dim idObra As Integer = DirectCast(Me.DataContext, obras).idObras
                     ucObraVersion.idObra = idObra
                     Dim vt As dxwInicio = Window.GetWindow(Me)
                     ' The index value is Nothing here, unlike the grid link, which passes an
@@ -138,6 +139,8 @@ Public Class ucObra
     End Function
 
     Public Sub EstableceOrigenDatosAuxiliares() Implements tsWPF.IApCabLin.EstableceOrigenDatosAuxiliares
+        ' Autores: the one chosen is the one whose folder the work gets
+        cbAutor.ItemsSource = (From X As autores In bd.autores Order By X.OrdenListado).ToList()
         ' Idiomas
         Dim idiomas = (From enumeracion As bdMiroLia.enumeraciones In bd.enumeraciones Where enumeracion.gruposenumeraciones.Grupo = "IDIOMA").ToList
         cbIdioma.ItemsSource = idiomas
