@@ -59,7 +59,7 @@ Public Class ServiciosMiroLia
         Return Estados("WHERE c.idObrasVersion = @id", idObraVersion.Value)
     End Function
 
-    ' The MP3 -> OGG transcoding is a plain stand-in: it writes which chapters it would convert.
+    ' Converts each chapter's MP3 that has no OGG yet, then returns the version's chapter states.
     Public Function ActualizaObraVersion(idObraVersion As Integer) As EstadoCapitulo() Implements IServiciosMiroLia.ActualizaObraVersion
         Return Estados("WHERE c.idObrasVersion = @id", idObraVersion, True)
     End Function
@@ -73,18 +73,68 @@ Public Class ServiciosMiroLia
             Using r As MySqlDataReader = cmd.ExecuteReader()
                 While r.Read()
                     Dim fichero As String = Path.Combine(Raiz, Convert.ToString(r(3)), Convert.ToString(r(2)), Convert.ToString(r(1)))
+                    If convertir AndAlso File.Exists(fichero & ".mp3") AndAlso Not File.Exists(fichero & ".ogg") Then ConvierteOGG(fichero)
                     Dim estado As New EstadoCapitulo With {
                         .idCapitulo = r.GetInt32(0),
                         .EstadoMP3 = If(File.Exists(fichero & ".mp3"), Correcto, NoExiste),
                         .EstadoOGG = If(File.Exists(fichero & ".ogg"), Correcto, NoExiste)}
-                    If convertir AndAlso estado.EstadoMP3 = Correcto AndAlso estado.EstadoOGG = NoExiste Then
-                        Console.WriteLine("Convertiría a OGG el capítulo " & estado.idCapitulo & ": " & fichero & ".mp3")
-                    End If
                     lista.Add(estado)
                 End While
             End Using
         End Using
         Return lista.ToArray()
     End Function
+
+    ' Writes fichero.ogg (Ogg Vorbis, same channels and sample rate) from fichero.mp3: NLayer decodes, OggVorbisEncoder encodes.
+    ' On failure the error goes to the console and no .ogg is left.
+    Private Shared Sub ConvierteOGG(fichero As String)
+        Try
+            Using mp3 As New MpegFile(fichero & ".mp3"), ogg As FileStream = File.Create(fichero & ".ogg")
+                Dim canales As Integer = mp3.Channels
+                Dim info As VorbisInfo = VorbisInfo.InitVariableBitRate(canales, mp3.SampleRate, 0.5F)
+                Dim estado As ProcessingState = ProcessingState.Create(info)
+                Dim flujo As New OggStream(New Random().Next())
+                flujo.PacketIn(HeaderPacketBuilder.BuildInfoPacket(info))
+                flujo.PacketIn(HeaderPacketBuilder.BuildCommentsPacket(New Comments()))
+                flujo.PacketIn(HeaderPacketBuilder.BuildBooksPacket(info))
+                EscribePaginas(estado, flujo, ogg, True)
+                ' NLayer gives interleaved samples; the encoder takes one array per channel.
+                Dim muestras(4096 * canales - 1) As Single
+                Dim leidas As Integer = mp3.ReadSamples(muestras, 0, muestras.Length) \ canales
+                If leidas = 0 Then Throw New InvalidDataException("Sin audio MPEG")
+                While leidas > 0
+                    Dim datos(canales - 1)() As Single
+                    For c As Integer = 0 To canales - 1
+                        datos(c) = New Single(leidas - 1) {}
+                        For i As Integer = 0 To leidas - 1
+                            datos(c)(i) = muestras(i * canales + c)
+                        Next
+                    Next
+                    estado.WriteData(datos, leidas, 0)
+                    EscribePaginas(estado, flujo, ogg)
+                    leidas = mp3.ReadSamples(muestras, 0, muestras.Length) \ canales
+                End While
+                estado.WriteEndOfStream()
+                EscribePaginas(estado, flujo, ogg, True)
+            End Using
+            Console.WriteLine("Convertido " & fichero & ".mp3 a OGG")
+        Catch ex As Exception
+            File.Delete(fichero & ".ogg")
+            Console.WriteLine("No se pudo convertir " & fichero & ".mp3: " & ex.Message)
+        End Try
+    End Sub
+
+    ' Moves the encoded packets into the Ogg stream and writes its pages (forzar: also the last, unfilled one).
+    Private Shared Sub EscribePaginas(estado As ProcessingState, flujo As OggStream, destino As Stream, Optional forzar As Boolean = False)
+        Dim paquete As OggPacket = Nothing
+        Dim pagina As OggPage = Nothing
+        While estado.PacketOut(paquete)
+            flujo.PacketIn(paquete)
+        End While
+        While flujo.PageOut(pagina, forzar)
+            destino.Write(pagina.Header, 0, pagina.Header.Length)
+            destino.Write(pagina.Body, 0, pagina.Body.Length)
+        End While
+    End Sub
 
 End Class
