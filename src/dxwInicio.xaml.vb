@@ -75,11 +75,11 @@ Public Class dxwInicio
                     tipo = dom.Load(IO.File.ReadAllBytes(ens)).GetType(clase, False, True)
                     Try
                         Dim m = tipo.GetMethod(Ttagi(sender.tag, "SUB")).Invoke(Nothing, Nothing)
+                    Finally
                         AppDomain.Unload(dom)
                         tipo = Nothing
-                    Catch ex As Exception
-
                     End Try
+                    Exit Sub
                 Else
                     tipo = FindType(clase)
                 End If

@@ -65,10 +65,10 @@ Partial Public Class ucCapitulos
 
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         If Defecto Then
-            ' This needs at least one selected row. It passes the first row's idObras as the key
-            ' to a new ucCapitulos.
-            Dim idLibros As Integer = Me.gc.SelectedItems(0).idObras
-            Dim ucGastos = New ucCapitulos
+            ' This needs at least one selected row. It passes the first row's idCapitulos as the
+            ' key to a new ucCapitulo.
+            Dim idLibros As Integer = Me.gc.SelectedItems(0).idCapitulos
+            Dim ucGastos = New ucCapitulo
             ApCabLin.AbrirUcCL(ucGastos, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, idLibros, True, Nothing)
         Else
             ' Opens the single-chapter editor for the clicked row's idCapitulos.
@@ -109,7 +109,7 @@ Partial Public Class ucCapitulos
     End Property
 
     Public Sub Nuevo() Implements IApLineas.Nuevo
-        Dim ucCapitulo = New ucCapitulos
+        Dim ucCapitulo = New ucCapitulo
         ApCabLin.AbrirUcCL(ucCapitulo, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, Nothing, True, Nothing)
     End Sub
 

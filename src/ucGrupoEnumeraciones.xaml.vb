@@ -55,7 +55,7 @@ Partial Public Class ucGrupoEnumeraciones
                 Dim ge As bdMiroLia.gruposenumeraciones = apCL.DataContext
 
                 ' An empty code or an empty Grupo leaves the value as typed.
-                If e.Value.ToString.Length > 0 And ge.Grupo.Length > 0 Then
+                If CStr(e.Value) <> "" And ge.Grupo <> "" Then
                     ' Adds the group prefix once, for example Grupo "COLOR" turns "ROJO" into
                     ' "COLOR.ROJO", while "COLOR.ROJO" is kept. The match is case-sensitive, so
                     ' "color.ROJO" becomes "COLOR.color.ROJO".

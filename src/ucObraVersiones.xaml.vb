@@ -20,13 +20,13 @@ Public Class ucObraVersiones
     Private Sub ApLineas_Enlazar(Celda As DevExpress.Xpf.Grid.EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         If Defecto Then
             ' Needs at least one selected row, otherwise index 0 throws. Only the first selected
-            ' row's work is used.
-            Dim idObras As Integer = gc.SelectedItems(0).idObras
-            Dim nuevoucObrasVersiones = New ucObraVersiones
+            ' row's version is opened.
+            Dim idObrasVersion As Integer = gc.SelectedItems(0).idObrasVersion
+            Dim nuevoucObraVersion = New ucObraVersion
             ' The control must sit in a dxwInicio window. Otherwise mw is Nothing and mw.grupodoc
             ' throws.
             Dim mw = CType(Window.GetWindow(Me), dxwInicio)
-            tsWPF.ApCabLin.AbrirUcCL(nuevoucObrasVersiones, mw.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idObras, True, Nothing)
+            tsWPF.ApCabLin.AbrirUcCL(nuevoucObraVersion, mw.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idObrasVersion, True, Nothing)
         Else
             Dim ov As bdMiroLia.obrasversion = DirectCast(Celda.RowData.Row, bdMiroLia.obrasversion)
             Dim nuevoucObraVersion = New ucObraVersion
@@ -54,9 +54,9 @@ Public Class ucObraVersiones
     End Property
 
     Public Sub Nuevo() Implements tsWPF.IApLineas.Nuevo
-        Dim nuevoucObrasVersiones = New ucObraVersiones
+        Dim nuevoucObraVersion = New ucObraVersion
         Dim mw = CType(Window.GetWindow(Me), dxwInicio)
-        tsWPF.ApCabLin.AbrirUcCL(nuevoucObrasVersiones, mw.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True, Nothing)
+        tsWPF.ApCabLin.AbrirUcCL(nuevoucObraVersion, mw.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True, Nothing)
     End Sub
 
     Public Sub EstableceApLin(ApLin As tsWPF.ApLineas) Implements tsWPF.IApLineas.EstableceApLin

@@ -22,7 +22,7 @@ Partial Public Class ucObras
 			' The default action reads the first selected row of the grid, not the row of the
 			' clicked cell.
 			Dim IdAutor As Integer = gc.SelectedItems(0).idObras
-			Dim vista As New ucObras
+			Dim vista As New ucObra
 			Dim DialogoBase As dxwInicio = Window.GetWindow(Me)
 			ApCabLin.AbrirUcCL(vista, DialogoBase.grupodoc, , ApLineas.dcfg, ApLineas.dcn, , ApLineas.dsc, ApLineas.OtrosParametros, IdAutor)
 		Else

@@ -36,7 +36,7 @@ Public Class ApCabLin
         ContenedorCL = New ContenedorDocumento(control)
     End Sub
 
-    ''' <summary>Opens uc (an editor, or a list) in a new document of grupo, on the record whose key is ValorCampoIndice (Nothing: a new one).</summary>
+    ''' <summary>Opens the editor uc in a new document of grupo, on the record whose key is ValorCampoIndice (Nothing: a new one).</summary>
     Public Shared Sub AbrirUcCL(uc As Object, grupo As DocumentGroup, Optional Padre As Object = Nothing,
                                 Optional dcfg As DatosConfiguracionCliente = Nothing, Optional dcn As DatosConexionCliente = Nothing,
                                 Optional Modo As Integer = 0, Optional dsc As DatosSesionCliente = Nothing,
@@ -45,12 +45,8 @@ Public Class ApCabLin
         If dcfg IsNot Nothing Then ApCabLin.dcfg = dcfg
         If dcn IsNot Nothing Then ApCabLin.dcn = dcn
         If dsc IsNot Nothing Then ApCabLin.dsc = dsc
-        If TypeOf uc Is IApLineas Then
-            ApLineas.Abrir(CType(uc, IApLineas), grupo, ApCabLin.dcfg, ApCabLin.dcn, ApCabLin.dsc, OtrosParametros)
-        Else
-            Dim ap As New ApCabLin(CType(uc, IApCabLin)) With {.OtrosParametros = OtrosParametros, .valorInicial = ValorCampoIndice}
-            ap.Abre(grupo)
-        End If
+        Dim ap As New ApCabLin(CType(uc, IApCabLin)) With {.OtrosParametros = OtrosParametros, .valorInicial = ValorCampoIndice}
+        ap.Abre(grupo)
     End Sub
 
     ''' <summary>The record shown; also the screen's DataContext.</summary>
