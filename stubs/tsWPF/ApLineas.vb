@@ -24,15 +24,11 @@ Public Class ApLineas
             Dim tipo = tsl5.Rutinas.FindType(parametro)
             If tipo Is Nothing Then Throw New TypeLoadException("No se encuentra la pantalla " & parametro)
             Dim grupo = CType(CType(ventana, FrameworkElement).FindName("grupodoc"), DocumentGroup)
-            Abrir(CType(Activator.CreateInstance(tipo), IApLineas), grupo, dcfg, dcn, dsc, "")
+            Dim ap As New ApLineas(CType(Activator.CreateInstance(tipo), IApLineas)) With {.dcfg = dcfg, .dcn = dcn, .dsc = dsc}
+            ap.Mostrar(grupo)
         Catch ex As Exception
             Aviso(ex)
         End Try
-    End Sub
-
-    Friend Shared Sub Abrir(uc As IApLineas, grupo As DocumentGroup, dcfg As DatosConfiguracionCliente, dcn As DatosConexionCliente, dsc As DatosSesionCliente, OtrosParametros As String)
-        Dim ap As New ApLineas(uc) With {.dcfg = dcfg, .dcn = dcn, .dsc = dsc, .OtrosParametros = OtrosParametros}
-        ap.Mostrar(grupo)
     End Sub
 
     Private Sub Mostrar(grupo As DocumentGroup)
