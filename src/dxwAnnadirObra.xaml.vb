@@ -21,7 +21,7 @@ Public Class dxwAnnadirObra
         Me.Close()
     End Sub
 
-    Private Sub dxwAnnadirAutor_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+    Private Sub dxwAnnadirObra_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
 
         Try
             lo = (From o As obras In _bd.obras Order By o.autores.OrdenListado, o.TituloOriginal).ToList

@@ -104,7 +104,7 @@ Class ucAutor
         Return bd
     End Function
 
-    Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvObras.CellValueChanged
+    Private Sub tvObras_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvObras.CellValueChanged
 
     End Sub
 

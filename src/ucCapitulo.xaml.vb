@@ -105,8 +105,8 @@ Partial Public Class ucCapitulo
                 c.idObrasVersion = idObraVersion
             End If
         Else
-            Dim cb As Integer = DirectCast(ValorCampoIndice, Integer)
-            c = bd.capitulos.First(Function(x) x.idCapitulos = cb)
+            Dim id As Integer = DirectCast(ValorCampoIndice, Integer)
+            c = bd.capitulos.First(Function(x) x.idCapitulos = id)
             Dim url As String = bd.enumeraciones.First(Function(x) x.Codigo = "CONF.URLCAP").ValorAlfabeticoLargo + c.idCapitulos.ToString + "&c=" + Utilidades.ClaveSHA1("capitulo" + c.idCapitulos.ToString)
 
             If Not c.idFicheroHTML.HasValue Then
@@ -126,7 +126,7 @@ Partial Public Class ucCapitulo
 #End Region
 
     Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
-        Dim gp As capitulos = apCL.DataContext
+        Dim capitulo As capitulos = apCL.DataContext
 
         Dim editor As tsWPF.dxwEditor
 
@@ -135,11 +135,11 @@ Partial Public Class ucCapitulo
         ' even if the editor throws.
         w.Visibility = Visibility.Hidden
         Try
-            If gp.idFicheroRTF.HasValue Then
+            If capitulo.idFicheroRTF.HasValue Then
                 ' When both copies exist, the RTF one is opened rather than the HTML.
-                editor = New tsWPF.dxwEditor(New MemoryStream(gp.ficheros1.Binario), DocumentFormat.Rtf, DocumentFormat.Rtf, AddressOf Guardarhtml, Nothing)
-            ElseIf gp.idFicheroHTML.HasValue Then
-                editor = New tsWPF.dxwEditor(New MemoryStream(gp.ficheros.Binario), DocumentFormat.Html, DocumentFormat.Rtf, AddressOf Guardarhtml, Nothing)
+                editor = New tsWPF.dxwEditor(New MemoryStream(capitulo.ficheros1.Binario), DocumentFormat.Rtf, DocumentFormat.Rtf, AddressOf Guardarhtml, Nothing)
+            ElseIf capitulo.idFicheroHTML.HasValue Then
+                editor = New tsWPF.dxwEditor(New MemoryStream(capitulo.ficheros.Binario), DocumentFormat.Html, DocumentFormat.Rtf, AddressOf Guardarhtml, Nothing)
             Else
                 editor = New tsWPF.dxwEditor(Nothing, DocumentFormat.Rtf, DocumentFormat.Rtf, AddressOf Guardarhtml, Nothing)
             End If
@@ -154,22 +154,22 @@ Partial Public Class ucCapitulo
 
     Private Sub Guardarhtml(ms As MemoryStream, msHTML As MemoryStream)
         Try
-            Dim gp As capitulos = apCL.DataContext
+            Dim capitulo As capitulos = apCL.DataContext
             ' A missing file row is created here, so the first save of a chapter has somewhere to
             ' put the bytes.
-            If gp.ficheros Is Nothing Then
-                gp.ficheros = New ficheros
+            If capitulo.ficheros Is Nothing Then
+                capitulo.ficheros = New ficheros
             End If
             ' ficheros takes the HTML and ficheros1 the RTF, the same roles Button_Click reads
             ' them in. Swapping them would reopen the wrong format.
-            gp.ficheros.Binario = msHTML.ToArray
-            If gp.ficheros1 Is Nothing Then
-                gp.ficheros1 = New ficheros
+            capitulo.ficheros.Binario = msHTML.ToArray
+            If capitulo.ficheros1 Is Nothing Then
+                capitulo.ficheros1 = New ficheros
             End If
-            gp.ficheros1.Binario = ms.ToArray
+            capitulo.ficheros1.Binario = ms.ToArray
             apCL.Guardar(Nothing, Nothing, True, False)
             ' The browser shows the HTML just saved, not the live page.
-            myWebBrowser.NavigateToStream(New MemoryStream(gp.ficheros.Binario))
+            myWebBrowser.NavigateToStream(New MemoryStream(capitulo.ficheros.Binario))
         Catch ex As Exception
             DXMessageBox.Show(ex.Message, "Atención")
         End Try

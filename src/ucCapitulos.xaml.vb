@@ -36,8 +36,8 @@ Partial Public Class ucCapitulos
 
                     ' bd is set only in ObtieneContexto, which must have run before this.
                     Dim cl As ServiciosMiroLiaClient = ObtieneWCFServicioMirolia(bd)
-                    Dim idLibros As Integer?
-                    EstadosCapitulos = cl.ObtieneEstadoCapitulos(idLibros)
+                    Dim idObraVersion As Integer?
+                    EstadosCapitulos = cl.ObtieneEstadoCapitulos(idObraVersion)
                     ' RefreshData makes the grid fetch the unbound values again, so the new states
                     ' reach gc_CustomUnboundColumnData. The columns are shown only after this
                     ' succeeds.
@@ -67,14 +67,14 @@ Partial Public Class ucCapitulos
         If Defecto Then
             ' This needs at least one selected row. It passes the first row's idCapitulos as the
             ' key to a new ucCapitulo.
-            Dim idLibros As Integer = Me.gc.SelectedItems(0).idCapitulos
-            Dim ucGastos = New ucCapitulo
-            ApCabLin.AbrirUcCL(ucGastos, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, idLibros, True, Nothing)
+            Dim idCapitulo As Integer = Me.gc.SelectedItems(0).idCapitulos
+            Dim uc = New ucCapitulo
+            ApCabLin.AbrirUcCL(uc, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, idCapitulo, True, Nothing)
         Else
             ' Opens the single-chapter editor for the clicked row's idCapitulos.
-            Dim gasto = CType(Celda.RowData.Row, bdMiroLia.capitulos)
-            Dim ucGasto = New ucCapitulo
-            ApCabLin.AbrirUcCL(ucGasto, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, gasto.idCapitulos, True, Nothing)
+            Dim capitulo = CType(Celda.RowData.Row, bdMiroLia.capitulos)
+            Dim uc = New ucCapitulo
+            ApCabLin.AbrirUcCL(uc, CType(Window.GetWindow(Me), dxwInicio).grupodoc, Nothing, Me.ApLineas.dcfg, Me.ApLineas.dcn, 0, Me.ApLineas.dsc, Me.ApLineas.OtrosParametros, capitulo.idCapitulos, True, Nothing)
         End If
 
 

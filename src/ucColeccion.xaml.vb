@@ -130,7 +130,7 @@ Partial Class ucColeccion
         Return Me.bd
     End Function
 
-    Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles tvObras.CellValueChanged
+    Private Sub tvObras_CellValueChanged(sender As Object, e As CellValueChangedEventArgs) Handles tvObras.CellValueChanged
     End Sub
     Public Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApCabLin.ObtienePermisos
         Return Comun.ObtienePermisos(Me.bd, "AP.COLECCIONES", Me.apCL.dsc.idUsuario)

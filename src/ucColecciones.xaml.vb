@@ -27,12 +27,12 @@ Public Class ucColecciones
 
         'Si quisiéramos abrir el detalle pasando el código de la colección, 
         'esta sería la forma:
-        Dim uev As New ucColeccion
+        Dim uc As New ucColeccion
         ' The control must be hosted in a dxwInicio window to reach its grupodoc.
         Dim vnt As dxwInicio = Window.GetWindow(Me)
         ' Passing the row's idColeccion opens that collection; Nuevo passes Nothing instead to
         ' open a blank one.
-        tsWPF.ApCabLin.AbrirUcCL(uev, vnt.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, col.idColeccion, True, Nothing)
+        tsWPF.ApCabLin.AbrirUcCL(uc, vnt.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, col.idColeccion, True, Nothing)
     End Sub
 
     ''' <summary>
@@ -69,9 +69,9 @@ Public Class ucColecciones
     End Property
 
     Public Sub Nuevo() Implements tsWPF.IApLineas.Nuevo
-        Dim uei As New ucColeccion
+        Dim uc As New ucColeccion
         Dim vnt As dxwInicio = Window.GetWindow(Me)
-        tsWPF.ApCabLin.AbrirUcCL(uei, vnt.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True, Nothing)
+        tsWPF.ApCabLin.AbrirUcCL(uc, vnt.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True, Nothing)
     End Sub
 
     Private WithEvents ApLineas As tsWPF.ApLineas

@@ -34,7 +34,7 @@ Public Class ucGrupoUsuarios
     End Sub
 
     Private WithEvents apCL As ApCabLin
-    Private Sub ucgruposusuarios_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub apCL_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
 
         'Recuperamos la Propertyts
         Dim ts As PropiedadesTS = sender.parent.propiedadests

@@ -29,16 +29,16 @@ Public Class ucGruposEnumeraciones
     ''' </summary>
     Private Sub ApLineas_Enlazar(Celda As EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
         If Defecto Then
-            Dim ATrasp = gc.SelectedItems(0)
-            Dim idGrupo As Integer = ATrasp.idGrupoEnumeracion
+            Dim grupo = gc.SelectedItems(0)
+            Dim idGrupo As Integer = grupo.idGrupoEnumeracion
             Dim uc As New ucGrupoEnumeraciones()
             Dim dxwi As dxwInicio = Window.GetWindow(Me)
             ApCabLin.AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idGrupo, True, Nothing)
         Else
-            Dim ATrasp As gruposenumeraciones = Celda.RowData.Row
+            Dim grupo As gruposenumeraciones = Celda.RowData.Row
             Dim uc As New ucGrupoEnumeraciones()
             Dim dxwi As dxwInicio = Window.GetWindow(Me)
-            ApCabLin.AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, ATrasp.idGrupoEnumeracion, True, Nothing)
+            ApCabLin.AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, grupo.idGrupoEnumeracion, True, Nothing)
         End If
     End Sub
 

@@ -75,8 +75,8 @@ Public Class ucGruposUsuarios
     ''' exist on it.
     ''' </summary>
     Private Sub ApLineas_Enlazar(Celda As EditGridCellData, Defecto As Boolean) Handles ApLineas.Enlazar
-        Dim ATrasp = gc.SelectedItems(0)
-        Dim idGrupo As Integer = ATrasp.idGrupo
+        Dim grupo = gc.SelectedItems(0)
+        Dim idGrupo As Integer = grupo.idGrupo
         Dim uc As New ucGrupoUsuarios()
         Dim dxwi As dxwInicio = Window.GetWindow(Me)
         ApCabLin.AbrirUcCL(uc, dxwi.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, idGrupo, True, Nothing)

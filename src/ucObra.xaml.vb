@@ -78,7 +78,7 @@ Public Class ucObra
                 Case "codigonuevo"
                     ' Only the CodigoNuevo column opens a version, and it uses the first selected
                     ' row. The field name is compared in lower case.
-                    idObraVersion = CType(gcObras.SelectedItems(0), obrasversion).idObrasVersion
+                    idObraVersion = CType(gcVersiones.SelectedItems(0), obrasversion).idObrasVersion
                     ucObraVersion = New ucObraVersion
                     vt = Window.GetWindow(Me)
                     ApCabLin.AbrirUcCL(ucObraVersion, vt.grupodoc, Nothing, apCL.dcfg, apCL.dcn, 0, apCL.dsc, apCL.OtrosParametros, idObraVersion, True, Nothing)
@@ -125,7 +125,7 @@ Public Class ucObra
         Return bd
     End Function
 
-    Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvObras.CellValueChanged
+    Private Sub tvVersiones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tvVersiones.CellValueChanged
 
     End Sub
 
@@ -178,7 +178,7 @@ Public Class ucObra
         ' here.
         apCL.DataContext = obra
 
-        gcObras.ItemsSource = obra.obrasversion
+        gcVersiones.ItemsSource = obra.obrasversion
         gcGeneros.ItemsSource = obra.generos
         gcColeccion.ItemsSource = obra.obrascolecciones
 

@@ -93,7 +93,7 @@ Partial Public Class ucObraVersion
         Return Me.bd
     End Function
 
-    Private Sub tvEnumeraciones_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tv.CellValueChanged
+    Private Sub tv_CellValueChanged(sender As Object, e As DevExpress.Xpf.Grid.CellValueChangedEventArgs) Handles tv.CellValueChanged
     End Sub
 
     Public Function ObtienePermisos() As tsWPF.Permisos Implements tsWPF.IApCabLin.ObtienePermisos
@@ -131,11 +131,11 @@ Partial Public Class ucObraVersion
         Else
             Dim idObraVersion As Integer = CInt(ValorCampoIndice)
             dc = bd.obrasversion.First(Function(x) x.idObrasVersion = idObraVersion)
-            Dim servBbidi As servicioMirolia.ServiciosMiroLiaClient
-            servBbidi = Comun.ObtieneWCFServicioMirolia(bd)
+            Dim servicio As servicioMirolia.ServiciosMiroLiaClient
+            servicio = Comun.ObtieneWCFServicioMirolia(bd)
             ' States must be loaded before the grid is bound, because
             ' gcCapitulo_CustomUnboundColumnData reads them for every row.
-            EstadosCapitulos = servBbidi.ObtieneEstadoCapitulos(dc.idObrasVersion)
+            EstadosCapitulos = servicio.ObtieneEstadoCapitulos(dc.idObrasVersion)
         End If
         Dim ObraVer As obrasversion
         If ValorCampoIndice Is Nothing Then

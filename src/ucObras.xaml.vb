@@ -21,10 +21,10 @@ Partial Public Class ucObras
 		If Defecto Then
 			' The default action reads the first selected row of the grid, not the row of the
 			' clicked cell.
-			Dim IdAutor As Integer = gc.SelectedItems(0).idObras
+			Dim idObra As Integer = gc.SelectedItems(0).idObras
 			Dim vista As New ucObra
 			Dim DialogoBase As dxwInicio = Window.GetWindow(Me)
-			ApCabLin.AbrirUcCL(vista, DialogoBase.grupodoc, , ApLineas.dcfg, ApLineas.dcn, , ApLineas.dsc, ApLineas.OtrosParametros, IdAutor)
+			ApCabLin.AbrirUcCL(vista, DialogoBase.grupodoc, , ApLineas.dcfg, ApLineas.dcn, , ApLineas.dsc, ApLineas.OtrosParametros, idObra)
 		Else
 			Dim row As obras = Celda.RowData.Row
 			Dim vista As New ucObra

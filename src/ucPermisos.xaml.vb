@@ -14,15 +14,15 @@ Public Class ucPermisos
 
     Private WithEvents ApLineas As ApLineas
 
-#Region "IApCabLin"
+#Region "IApLineas"
 
-    Public ReadOnly Property Titulo As String Implements IAplineas.Titulo
+    Public ReadOnly Property Titulo As String Implements IApLineas.Titulo
         Get
             Return "Permisos"
         End Get
     End Property
 
-    Public Sub EstableceDataContext(ByRef DataContext As Object) Implements IAplineas.EstableceDataContext
+    Public Sub EstableceDataContext(ByRef DataContext As Object) Implements IApLineas.EstableceDataContext
         Try
             Dim permisos As List(Of bdMiroLia.permisos)
             permisos = (From d In bd.permisos Order By d.Descripcion).ToList
@@ -34,33 +34,33 @@ Public Class ucPermisos
         End Try
     End Sub
 
-    Public ReadOnly Property NombreTablaBase As String Implements IAplineas.NombreTablaBase
+    Public ReadOnly Property NombreTablaBase As String Implements IApLineas.NombreTablaBase
         Get
             Return "permisos"
         End Get
     End Property
 
-    Public Sub Nuevo() Implements IAplineas.Nuevo
+    Public Sub Nuevo() Implements IApLineas.Nuevo
         Dim nuevopermiso As New ucPermiso
         Dim ventana As dxwInicio
         ventana = CType(Window.GetWindow(Me), dxwInicio)
         ApCabLin.AbrirUcCL(nuevopermiso, ventana.grupodoc, Nothing, ApLineas.dcfg, ApLineas.dcn, 0, ApLineas.dsc, ApLineas.OtrosParametros, Nothing, True, Nothing)
     End Sub
 
-    Public Sub EstableceApLin(ApLin As ApLineas) Implements IAplineas.EstableceApLin
+    Public Sub EstableceApLin(ApLin As ApLineas) Implements IApLineas.EstableceApLin
         Me.ApLineas = ApLin
     End Sub
 
-    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IAplineas.ObtieneContexto
+    Public Function ObtieneContexto(dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements IApLineas.ObtieneContexto
         bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return bd
     End Function
 
-    Public Function ObtienePermisos() As tsWPF.Permisos Implements IAplineas.ObtienePermisos
+    Public Function ObtienePermisos() As tsWPF.Permisos Implements IApLineas.ObtienePermisos
         Return Comun.ObtienePermisos(bd, "AP.PERMISOS", ApLineas.dsc.idUsuario)
     End Function
 
-    Public Function ObtieneRejilla() As tsGridControl Implements IAplineas.ObtieneRejilla
+    Public Function ObtieneRejilla() As tsGridControl Implements IApLineas.ObtieneRejilla
         Return gc
     End Function
 #End Region

@@ -41,7 +41,7 @@ Public Class ucUsuario
         End If
 
     End Sub
-    Private Sub ucpersona_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub apCL_ValidarControl(sender As Object, e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim ts As PropiedadesTS = sender.parent.propiedadests
         If ts IsNot Nothing Then
             Dim usuario As usuarios = CType(Me.apCL.DataContext, usuarios)
@@ -132,8 +132,8 @@ Public Class ucUsuario
         If ValorCampoIndice Is Nothing Then
             usuario = New usuarios
         Else
-            Dim dh As Integer = CType(ValorCampoIndice, Integer)
-            usuario = (From p In bd.usuarios Where p.idUsuario = dh).First
+            Dim idUsuario As Integer = CType(ValorCampoIndice, Integer)
+            usuario = (From p In bd.usuarios Where p.idUsuario = idUsuario).First
         End If
         Return usuario
     End Function

@@ -61,7 +61,7 @@ Class ucCambioContrasenna
 
     End Sub
 
-    Private Sub ucpersona_ValidarControl(ByVal sender As Object, ByVal e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As tsWPF.ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
+    Private Sub apCL_ValidarControl(ByVal sender As Object, ByVal e As DevExpress.Xpf.Editors.ValidationEventArgs, ByRef ev As tsWPF.ErrorValidacion, ByRef ValorOriginalCambiado As Object) Handles apCL.ValidarControl
         Dim pts As PropiedadesTS = sender.parent.propiedadests
         If pts IsNot Nothing Then
             Dim u As usuarios = DirectCast(apCL.DataContext, usuarios)
@@ -171,11 +171,11 @@ Class ucCambioContrasenna
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object) As Object Implements tsWPF.IApCabLin.ObtieneDataContext
-        Dim ca As Integer = Comun.dsc.idUsuario
+        Dim idUsuario As Integer = Comun.dsc.idUsuario
         Dim r As usuarios = (From p In bd.usuarios
                            Select p
-                           Where p.idUsuario = ca).First
-        ValorCampoIndice = ca
+                           Where p.idUsuario = idUsuario).First
+        ValorCampoIndice = idUsuario
         Return r
     End Function
 End Class
