@@ -12,8 +12,3 @@ Public Class Utilidades
         Return tsl5.crypt.SHA1(texto)
     End Function
 End Class
-
-Namespace EntidadesS
-    Public Class Grupos
-    End Class
-End Namespace

@@ -10,7 +10,6 @@ Imports System.Windows
 Imports System.Windows.Input
 Imports System.Windows.Media
 Imports bdMiroLia.Utilidades
-Imports bdMiroLia.EntidadesS
 Imports tsWPF.ApCabLin
 Imports tsl5.Rutinas
 Imports bdMiroLia
@@ -74,7 +73,7 @@ Public Class dxwInicio
                     Dim dom = AppDomain.CreateDomain("prueba2")
                     tipo = dom.Load(IO.File.ReadAllBytes(ens)).GetType(clase, False, True)
                     Try
-                        Dim m = tipo.GetMethod(Ttagi(sender.tag, "SUB")).Invoke(Nothing, Nothing)
+                        tipo.GetMethod(Ttagi(sender.tag, "SUB")).Invoke(Nothing, Nothing)
                     Finally
                         AppDomain.Unload(dom)
                         tipo = Nothing
@@ -111,8 +110,6 @@ Public Class dxwInicio
         Dim usuario As String
         Dim sha1Pwd As String
         Dim lusuarios As List(Of usuarios)
-        Dim idg As Grupos
-        Dim sessioncliente As tsl5.Datos.DatosSesionCliente
         Dim id As tsWPF.dxwIdentificacion = Nothing
 G10:
         Try

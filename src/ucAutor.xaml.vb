@@ -114,9 +114,7 @@ Class ucAutor
 
     Public Function ObtieneTituloPestaña() As String Implements IApCabLin.ObtieneTituloPestaña
         Dim a As autores = CType(apCL.DataContext, autores)
-        Dim titulo As String
-        titulo = a.Nombre & " " & a.Apellidos
-        Return titulo
+        Return a.Nombre & " " & a.Apellidos
     End Function
 
     ''' <summary>Carga los orígenes de datos de los LookUp y las listasDe

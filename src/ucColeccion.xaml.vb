@@ -126,7 +126,7 @@ Partial Class ucColeccion
     Public Function ObtieneContexto(ByVal dcn As DatosConexionCliente) As System.Data.Objects.ObjectContext Implements tsWPF.IApCabLin.ObtieneContexto
         ' Only the first database in the connection data is used. Other members query bd, so this
         ' must run before them.
-        Me.bd = Utilidades.NuevaConexion(CType(dcn.BasesDatos(0), String))
+        Me.bd = Utilidades.NuevaConexion(dcn.BasesDatos(0))
         Return Me.bd
     End Function
 

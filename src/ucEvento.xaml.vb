@@ -107,13 +107,6 @@ Public Class ucEvento
             End If
         End If
 
-        If ValorCampoIndice Is Nothing Then
-            Dim evFoto = New eventos
-        Else
-            Dim idEvento As Integer = ValorCampoIndice
-            Dim evFoto As eventos = (From a In bd.eventos Select a Where a.idEventos = idEvento).First
-        End If
-
         DataContextEstablecido = True
         Return ev
     End Function

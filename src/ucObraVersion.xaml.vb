@@ -108,7 +108,7 @@ Partial Public Class ucObraVersion
 #End Region
 
     Public Sub EstableceOrigenDatosAuxiliares() Implements tsWPF.IApCabLin.EstableceOrigenDatosAuxiliares
-        cbIdioma.ItemsSource = bd.enumeraciones.Select(Function(enumeracion) enumeracion).Where(Function(enumeracion) enumeracion.gruposenumeraciones.Grupo = "IDIOMA").ToList
+        cbIdioma.ItemsSource = bd.enumeraciones.Where(Function(enumeracion) enumeracion.gruposenumeraciones.Grupo = "IDIOMA").ToList
         Dim listaAcc As List(Of Accion) = New List(Of Accion)
         listaAcc.Add(New Accion With {.idAccion = 1, .Descripcion = "ACTUALIZAR MP3 A OGG"})
         listaAcc.Add(New Accion With {.idAccion = 2, .Descripcion = "VER PAGINA WEB DE LA VERSIÓN"})
@@ -142,7 +142,7 @@ Partial Public Class ucObraVersion
             ObraVer = New obrasversion()
         Else
             Dim idVersion As Integer = CInt(ValorCampoIndice)
-            ObraVer = bd.obrasversion.Select(Function(a) a).Where(Function(a) a.idObrasVersion = idVersion).First()
+            ObraVer = bd.obrasversion.Where(Function(a) a.idObrasVersion = idVersion).First()
         End If
 
         gcCapitulo.ItemsSource = ObraVer.capitulos

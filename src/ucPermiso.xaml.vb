@@ -70,8 +70,8 @@ Public Class ucPermiso
     Public Sub EstableceOrigenDatosAuxiliares() Implements tsWPF.IApCabLin.EstableceOrigenDatosAuxiliares
         ' Loads all groups and users once. The combos display Descripcion or Nombre and store the
         ' id.
-        cbGrupo.ItemsSource = bd.gruposusuarios.Select(Function(gru) gru).ToList
-        cbUsuario.ItemsSource = bd.usuarios.Select(Function(usu) usu).ToList
+        cbGrupo.ItemsSource = bd.gruposusuarios.ToList
+        cbUsuario.ItemsSource = bd.usuarios.ToList
     End Sub
 
     Public Function ObtieneDataContext(ValorCampoIndice As Object) As Object Implements tsWPF.IApCabLin.ObtieneDataContext

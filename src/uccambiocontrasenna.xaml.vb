@@ -1,7 +1,6 @@
 Imports System.Data.Objects
 Imports tsWPF
 Imports System.Data.Objects.DataClasses
-Imports System.Data.Entity.Core.EntityKey
 Imports bdMiroLia
 Imports tsl5.Datos
 Imports System.Data.Objects.SqlClient
