@@ -111,7 +111,7 @@ Public Class dxwInicio
         Dim sha1Pwd As String
         Dim lusuarios As List(Of usuarios)
         Dim id As tsWPF.dxwIdentificacion = Nothing
-G10:
+Identificacion:
         Try
 
             id = New tsWPF.dxwIdentificacion
@@ -141,13 +141,13 @@ G10:
                 End If
             Else
                 Environment.Exit(0)
-                GoTo G10
+                GoTo Identificacion
             End If
         Catch ex As Exception
                 If DXSplashScreen.IsActive Then DXSplashScreen.Close()
                 id.Close()
                 DXMessageBox.Show(ex.Message, "Atención", MessageBoxButton.OK)
-                GoTo G10
+                GoTo Identificacion
         Finally
             If DXSplashScreen.IsActive Then DXSplashScreen.Close()
         End Try

@@ -42,8 +42,8 @@ Public Class ucObraVersiones
             Dim versiones = bd.obrasversion.OrderBy(Function(o) o.obras.autores.OrdenListado).ThenBy(Function(o) o.Titulo).ToList
             DataContext = versiones
             gc.ItemsSource = versiones
-        Catch de As Exception
-            MsgBox(de.Message)
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 

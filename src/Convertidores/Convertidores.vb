@@ -10,8 +10,8 @@ Public Class ExistenLineasConverter
     ''' Expects an IEnumerable; the result is True when it has at least one element.
     ''' </summary>
     Public Function Convert(value As Object, targetType As System.Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
-        Dim value2 As IEnumerable(Of Object) = value
-        Return (value2.Count > 0)
+        Dim lineas As IEnumerable(Of Object) = value
+        Return (lineas.Count > 0)
     End Function
 
     ''' <summary>
